@@ -850,13 +850,13 @@ Namespace Brarevia.NetTrackBar
         Private Function GetResourceThumbImage(ByVal targetStatus As ThumbState) As Image
             Select Case targetStatus
                 Case ThumbState.Pressed
-                    Return Global.Resources.ThumbImages.ThumbPressed
+                    Return My.Resources.ThumbPressed
                 Case ThumbState.Hover
-                    Return Global.Resources.ThumbImages.ThumbHover
+                    Return My.Resources.ThumbHover
                 Case ThumbState.Disabled
-                    Return Global.Resources.ThumbImages.ThumbDisabled
+                    Return My.Resources.ThumbDisabled
                 Case Else
-                    Return Global.Resources.ThumbImages.ThumbImage
+                    Return My.Resources.ThumbImage
             End Select
         End Function
 
