@@ -777,7 +777,7 @@ Public Class NetTrackBar
 
   Protected Overrides Sub OnEnter(ByVal e As System.EventArgs)
     MyBase.OnEnter(e)
-    License.Validate()
+    License.CheckLicense()
   End Sub
 
   Protected Overrides Sub OnSizeChanged(ByVal e As System.EventArgs)
