@@ -92,9 +92,9 @@ Public Class NetTrackBar
   Private Function Get_ThumbX() As Single
     Dim p As Single
     p = m_ThumbPosRectangle.Width / 2
-    ' Left edge that centres the thumb on the value's position past the indent. Example: value 4,
-    ' 8.5 px per unit, indent 10, thumb width 11 gives 34 + 10 - 5.5 = 38.5.
-    Return m_PixelValue * m_Value + m_IndentHeight - p
+    ' Left edge that centres the thumb on the value's position past the indent. Example: value 4
+    ' above Minimum, 8.5 px per unit, indent 10, thumb width 11 gives 34 + 10 - 5.5 = 38.5.
+    Return m_PixelValue * (m_Value - m_Minimum) + m_IndentHeight - p
   End Function
 
   ''' <summary>
@@ -104,7 +104,7 @@ Public Class NetTrackBar
   Private Function Get_ThumbY() As Single
     Dim p As Single
     p = m_ThumbPosRectangle.Height / 2
-    Return m_PixelValue * m_Value + m_IndentHeight - p
+    Return m_PixelValue * (m_Value - m_Minimum) + m_IndentHeight - p
   End Function
 
   Private Function Get_ThumbImage(ByVal state As ControlMode) As Image
@@ -140,21 +140,22 @@ Public Class NetTrackBar
   ''' <summary>
   ''' Returns the value at the specified cursor location.
   ''' </summary>
-  ''' <returns>The Value at the location, or 0 if the location is not past the start of the control.</returns>
+  ''' <returns>The Value at the location, or Minimum if the location is not past the start of the track.</returns>
   Private Function Get_ValueFromLocation(ByVal pt As Point) As Integer
     Dim m As Single
     If Me.IsOrientationHorizontal Then
-      m = pt.X
+      m = pt.X - m_IndentHeight
     Else
-      m = pt.Y
+      m = pt.Y - m_IndentHeight
     End If
     If m > 0 Then
-      ' Fix truncates toward zero. Example: x = 30 at 8.5 px per unit gives 3.53, so 3.
-      Dim iVal As Integer = CInt(Fix(m / m_PixelValue))
+      ' Fix truncates toward zero. Example: x = 40 past an indent of 10 at 8.5 px per unit gives
+      ' Minimum + 3.53, so Minimum + 3.
+      Dim iVal As Integer = m_Minimum + CInt(Fix(m / m_PixelValue))
       Return iVal
     End If
-    ' Points at or before the control's leading edge map to 0.
-    Return 0
+    ' Points at or before the track's start map to Minimum.
+    Return m_Minimum
   End Function
 
   Private Function Get_ResizedThumbImage(ByVal state As ControlMode) As Image

@@ -775,18 +775,18 @@ Namespace Brarevia.NetTrackBar
         Private Function GetValueFromPoint(ByVal p As Point) As Integer
             Dim position As Single
             If Me.IsHorizontalTrackbar() Then
-                position = p.X
+                position = p.X - Me.intSlitPadding
             Else
-                position = p.Y
+                position = p.Y - Me.intSlitPadding
             End If
             If position > 0 Then
                 ' Fix truncates toward zero, so a point between two values maps to the lower one.
-                ' Example: x = 40 with 8.5 px per unit gives 4.7, which becomes 4. Points at or
-                ' before pixel 0 always give 0.
-                Dim result As Integer = CInt(Fix(position / Me.sngPixelsPerUnit))
+                ' Example: x = 50 with padding 10 and 8.5 px per unit gives Minimum + 4.7, which
+                ' becomes Minimum + 4. Points at or before the track's start always give Minimum.
+                Dim result As Integer = Me.intMinimum + CInt(Fix(position / Me.sngPixelsPerUnit))
                 Return result
             End If
-            Return 0
+            Return Me.intMinimum
         End Function
 
         Private Function GetStartingPosition() As Single
@@ -799,12 +799,12 @@ Namespace Brarevia.NetTrackBar
 
         ''' <summary>
         ''' Returns the thumb's left edge so that the thumb is centred on the value's pixel.
-        ''' Example: 8.5 px per unit, value 4, padding 10 and an 11 px thumb give 34 + 10 - 5.5 =
-        ''' 38.5.
+        ''' Example: 8.5 px per unit, value 4 above Minimum, padding 10 and an 11 px thumb give
+        ''' 34 + 10 - 5.5 = 38.5.
         ''' </summary>
         Private Function GetHorizontalTruncatedThumbPositionInPixels() As Single
             Dim rectangleHalfWidth As Single
-            Dim value As Single = Me.sngPixelsPerUnit * Me.intCurrentPosition
+            Dim value As Single = Me.sngPixelsPerUnit * (Me.intCurrentPosition - Me.intMinimum)
             value += Me.intSlitPadding
             rectangleHalfWidth = Me.rctSliderThumb.Width / 2
             Return value - rectangleHalfWidth
@@ -812,7 +812,7 @@ Namespace Brarevia.NetTrackBar
 
         Private Function GetVerticalTruncatedThumbPositionInPixels() As Single
             Dim rectangleHalfHeight As Single
-            Dim value As Single = Me.sngPixelsPerUnit * Me.intCurrentPosition
+            Dim value As Single = Me.sngPixelsPerUnit * (Me.intCurrentPosition - Me.intMinimum)
             value += Me.intSlitPadding
             rectangleHalfHeight = Me.rctSliderThumb.Height / 2
             Return value - rectangleHalfHeight
