@@ -187,22 +187,12 @@ Public Class NetTrackBarTests
         Dim bar As New TestBar()
         bar.Orientation = orientation
         bar.SmallChange = 2
-        Assert.True(bar.Press(up))
-        Assert.Equal(2, bar.Value)
-        Assert.True(bar.Press(across))
-        Assert.Equal(2, bar.Value)
-        Assert.True(bar.Press(Keys.PageUp))
-        Assert.Equal(7, bar.Value)
-        Assert.True(bar.Press(Keys.PageUp))
-        Assert.Equal(10, bar.Value)
-        Assert.True(bar.Press(Keys.PageDown))
-        Assert.Equal(5, bar.Value)
-        Assert.True(bar.Press(down))
-        Assert.Equal(3, bar.Value)
-        Assert.True(bar.Press(Keys.Home))
-        Assert.Equal(0, bar.Value)
-        Assert.True(bar.Press(Keys.End))
-        Assert.Equal(10, bar.Value)
+        Dim pressed As Keys() = {up, across, Keys.PageUp, Keys.PageUp, Keys.PageDown, down, Keys.Home, Keys.End}
+        Dim values As Integer() = {2, 2, 7, 10, 5, 3, 0, 10}
+        For i As Integer = 0 To pressed.Length - 1
+            Assert.True(bar.Press(pressed(i)))
+            Assert.Equal(values(i), bar.Value)
+        Next
         Assert.False(bar.Press(Keys.A))
     End Sub
 
