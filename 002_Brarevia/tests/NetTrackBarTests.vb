@@ -262,6 +262,21 @@ Public Class NetTrackBarTests
     End Sub
 
     <Fact>
+    Public Sub EnabledRepaintsTheThumbAwayFromTheParentsOrigin()
+        Dim bar As New NetTrackBar() With {.Location = New Point(60, 20)}
+        Dim repainted As New List(Of Rectangle)
+        ' Windows Forms repaints before it raises EnabledChanged; the bar repaints its new thumb after.
+        AddHandler bar.EnabledChanged, Sub() repainted.Clear()
+        AddHandler bar.Invalidated, Sub(sender As Object, e As InvalidateEventArgs) repainted.Add(e.InvalidRect)
+        Using host As New Host(New Button(), bar)
+            For Each enabled As Boolean In {False, True}
+                bar.Enabled = enabled
+                Assert.Contains(repainted, Function(r) r.Contains(TrackStart, ThumbY))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AppearanceFollowsItsProperties()
         Dim bar As New TestBar()
         bar.BackColor = Color.Red

@@ -801,8 +801,7 @@ Public Class NetTrackBar
   ''' Invalidates the area of the control.
   ''' </summary>
   Private Sub Control_InvalidateAndRefresh()
-    Dim r As Rectangle = New Rectangle(Me.Location, Me.Size)
-    Me.Invalidate_Control(r)
+    Me.Control_Invalidate()
   End Sub
 
   Private Sub Set_ThumbImage(ByVal mode As ControlMode, ByVal thumb As Image)

@@ -693,8 +693,7 @@ Namespace Brarevia.NetTrackBar
         End Sub
 
         Private Sub InvalidateBounds()
-            Dim rect As New Rectangle(Me.Location, Me.Size)
-            SafeInvalidate(rect)
+            SafeInvalidate()
         End Sub
 
         ''' <summary>
