@@ -144,7 +144,7 @@ Namespace Brarevia.NetTrackBar
             End Get
         End Property
 
-        <DefaultValue(180.0F), Category("Appearance"), Browsable(True), _
+        <DefaultValue(90.0F), Category("Appearance"), Browsable(True), _
          Description("Gets/Sets the angle of the gradient.")> _
         Public Property GradientAngle() As Single
             Get
@@ -261,8 +261,13 @@ Namespace Brarevia.NetTrackBar
                 If Me.ctlOrientation <> value Then
                     Me.ctlOrientation = value
                     ' Swapping width and height changes the size, so OnSizeChanged rebuilds the
-                    ' layout for the new orientation.
+                    ' layout for the new orientation. A square size does not change, so its layout
+                    ' is rebuilt here.
                     Me.Size = New Size(Me.Size.Height, Me.Size.Width)
+                    If Me.Width = Me.Height Then
+                        Me.RecalculateLayout()
+                        Me.Redraw()
+                    End If
                 End If
             End Set
         End Property
@@ -347,8 +352,8 @@ Namespace Brarevia.NetTrackBar
                 Return Me.intValue
             End Get
             Set(ByVal value As Integer)
-                ' "changed" compares the requested value with the old one before clamping.
-                Dim changed As Boolean = Not (Me.intValue = value)
+                ' "changed" compares the clamped value with the old one.
+                Dim changed As Boolean = Not (Me.intValue = Math.Min(Math.Max(value, Me.intMinimum), Me.intMaximum))
                 If value < Me.intMinimum Then
                     Me.intValue = Me.intMinimum
                 ElseIf value > Me.intMaximum Then
@@ -708,7 +713,11 @@ Namespace Brarevia.NetTrackBar
             Me.thumbStatus = ThumbState.None
             rect = New RectangleF(Me.rctSliderThumb.Location, Me.rctSliderThumb.Size)
             rect.Inflate(2, 2)
-            Me.SafeInvalidate(Me.rctSliderThumb)
+            If Me.BackColor = Color.Transparent Then
+                ' SafeInvalidate then invalidates the parent, which takes its own coordinates.
+                rect.Offset(Me.Location)
+            End If
+            Me.SafeInvalidate(rect)
             Me.thumbStatus = oldStatus
         End Sub
 
@@ -739,7 +748,7 @@ Namespace Brarevia.NetTrackBar
                     ' rect is a structure passed by value, so changing its size here never alters
                     ' rctSliderThumb. The image is always drawn at its natural size. Vertical bars
                     ' get a rotated copy on each paint: 90 degrees for TopLeft ticks, 270
-                    ' otherwise.
+                    ' otherwise. The copy is disposed once drawn.
                     Dim bmp As New Bitmap(img)
                     If Me.tsTickStyle = TickStyle.TopLeft Then
                         bmp.RotateFlip(RotateFlipType.Rotate90FlipNone)
@@ -751,6 +760,9 @@ Namespace Brarevia.NetTrackBar
                     rect.Width = img.Width
                 End If
                 g.DrawImage(img, rect)
+                If Not Me.IsHorizontalTrackbar() Then
+                    img.Dispose()
+                End If
             End If
         End Sub
 
@@ -1046,7 +1058,8 @@ Namespace Brarevia.NetTrackBar
             Dim start As Integer = Me.intMinimum
             Dim [end] As Integer = Me.intMaximum
 
-            For position As Integer = start To [end] Step Me.intTickFrequency
+            ' A frequency below 1 steps by 1, so the loop always ends.
+            For position As Integer = start To [end] Step Math.Max(Me.intTickFrequency, 1)
                 Me.lstTickPositions.Add(position)
                 Me.intTickCount += 1
             Next position
@@ -1114,10 +1127,11 @@ Namespace Brarevia.NetTrackBar
                 Me.rctBottomTickRectangle.Y = Me.rctTrackRectangle.Y - 8
 
                 'Determine spacing between the individual tickmarks
-                Me.sngLineSpacing = CSng(Me.rctTopTickRectangle.Width - 1) / CSng(Me.intTickCount - 1)
+                Me.sngLineSpacing = CSng(Me.rctTopTickRectangle.Width - 1) / CSng(Math.Max(Me.intTickCount - 1, 1))
 
                 'Set a convenient relationship between pixels per unit
-                Dim paddedLineSpacing As Single = Me.Maximum - Me.Minimum
+                ' A range of 0 counts as 1, so the thumb sits at the track's start.
+                Dim paddedLineSpacing As Single = Math.Max(Me.Maximum - Me.Minimum, 1)
                 ' paddedLineSpacing is a Single, so this is a floating division. Example: the
                 ' default 105 px width leaves an 85 px track; 85 / (10 - 0) = 8.5 px per unit.
                 Me.sngPixelsPerUnit = Me.rctTrackRectangle.Width / paddedLineSpacing
@@ -1164,10 +1178,10 @@ Namespace Brarevia.NetTrackBar
                 Me.rctBottomTickRectangle.X = Me.rctTrackRectangle.X - 8
 
                 'Determine spacing between the individual tickmarks
-                Me.sngLineSpacing = CSng(Me.rctTopTickRectangle.Height - 1) / CSng(Me.intTickCount - 1)
+                Me.sngLineSpacing = CSng(Me.rctTopTickRectangle.Height - 1) / CSng(Math.Max(Me.intTickCount - 1, 1))
 
                 'Set a convenient relationship between pixels per unit
-                Dim paddedLineSpacing As Single = Me.Maximum - Me.Minimum
+                Dim paddedLineSpacing As Single = Math.Max(Me.Maximum - Me.Minimum, 1)
                 Me.sngPixelsPerUnit = Me.rctTrackRectangle.Height / paddedLineSpacing
 
                 'Next the frame needs to be set
@@ -1227,6 +1241,7 @@ Namespace Brarevia.NetTrackBar
             If Not Me.Enabled Then
                 Exit Sub
             End If
+            MyBase.OnMouseDown(e)
             ' Taking focus lets the keys handled in ProcessCmdKey reach this control after a
             ' click.
             Dim focused As Boolean = Me.Focus()
@@ -1272,6 +1287,7 @@ Namespace Brarevia.NetTrackBar
             If Not Me.Enabled Then
                 Exit Sub
             End If
+            MyBase.OnMouseMove(e)
             If Me.IsThumbPressed() Then
                 ' A drag past a limit does nothing unless the background is transparent. In that
                 ' case the control is redrawn so the parent behind it is refreshed.
@@ -1316,6 +1332,7 @@ Namespace Brarevia.NetTrackBar
             If Not Me.Enabled Then
                 Exit Sub
             End If
+            MyBase.OnMouseUp(e)
             ' After release the pointer is still over the control, so the thumb goes back to hover
             ' rather than normal.
             Me.thumbStatus = ThumbState.Hover
