@@ -270,9 +270,9 @@ Public Class NetTrackBar
   Private Sub GetTickWidth()
     m_TickHeight = 0
     m_ArrTickPos = New List(Of Integer)
-    Dim s As Integer = m_Minimum, e As Integer = m_Maximum, i As Integer = m_TickFrequency
+    Dim s As Integer = m_Minimum, e As Integer = m_Maximum, i As Integer = Math.Max(m_TickFrequency, 1)
     ' Walks Minimum..Maximum in TickFrequency steps, collecting tick values and counting them into
-    ' m_TickHeight. The loop needs a positive step to end.
+    ' m_TickHeight. The loop needs a positive step to end, so a frequency below 1 steps by 1.
     For tickLocation As Integer = s To e Step i
       Me.m_ArrTickPos.Add(tickLocation)
       m_TickHeight += 1
@@ -526,6 +526,8 @@ Public Class NetTrackBar
         p.Width = thumb.Width
       End If
       g.DrawImage(thumb, p)
+      ' The rotated copy is made for this paint alone.
+      If Not Me.IsOrientationHorizontal Then thumb.Dispose()
     End If
   End Sub
 
@@ -555,8 +557,9 @@ Public Class NetTrackBar
     Dim r As New RectangleF(m_ThumbPosRectangle.Location, m_ThumbPosRectangle.Size)
     r.Inflate(2, 2)
     ' Invalidates the thumb's current area before its position changes, so the old image gets
-    ' painted over.
-    Invalidate_Control(m_ThumbPosRectangle)
+    ' painted over. A transparent control invalidates its parent, in the parent's coordinates.
+    If Me.BackColor = Color.Transparent Then r.Offset(Me.Location)
+    Invalidate_Control(r)
 
     m_ControlMode = t
   End Sub
@@ -647,6 +650,7 @@ Public Class NetTrackBar
   ''' <param name="e">Contains event data.</param>
   Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
     If Not Me.Enabled Then Return
+    MyBase.OnMouseDown(e)
 
     'otherwise get focus and ...
     Dim hasFocus As Boolean = Me.Focus()
@@ -695,6 +699,7 @@ Public Class NetTrackBar
   ''' <param name="e">Contains event data.</param>
   Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
     If Not Me.Enabled Then Return
+    MyBase.OnMouseMove(e)
 
     If Me.IsOnPressedState Then
       If Not Me.Can_ValueChange(e.Location) Then
@@ -741,6 +746,7 @@ Public Class NetTrackBar
   ''' <param name="e">Contains event data.</param>
   Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
     If Not Me.Enabled Then Return
+    MyBase.OnMouseUp(e)
     ' Ends a drag. The pointer is still over the control, so the mode returns to Hover.
     Me.m_ControlMode = ControlMode.Hover
     Me.Control_Refresh()
@@ -846,10 +852,11 @@ Public Class NetTrackBar
 
       ' Pixel spacing between m_TickHeight ticks across the tick row. Example: width 105, indent
       ' 10 gives an 85 px row; 11 ticks give 84 / 10 = 8.4 px.
-      m_TickWidth = CSng(m_ClientRectangle2.Width - 1) / CSng(m_TickHeight - 1)
-      Dim valueRange As Single = (Me.Maximum - Me.Minimum)
+      m_TickWidth = CSng(m_ClientRectangle2.Width - 1) / CSng(Math.Max(m_TickHeight - 1, 1))
+      Dim valueRange As Single = Math.Max(Me.Maximum - Me.Minimum, 1)
       ' Pixels per value unit, used by Get_ThumbX/Y and Get_ValueFromLocation. Example: an 85 px
       ' track with range 0..10 gives 8.5. valueRange is Single, so the division is floating point.
+      ' A range of 0 counts as 1, so the thumb sits at the track's start.
       m_PixelValue = m_RectDrawTrack.Width / valueRange
       If System.Windows.Forms.TrackBarRenderer.IsSupported Then
         ' CreateGraphics is needed only for this renderer call; Using disposes it.
@@ -900,9 +907,9 @@ Public Class NetTrackBar
       m_RectTicks = m_ClientRectangle2
       m_RectTicks.X = Me.m_RectDrawTrack.X - 8
 
-      m_TickWidth = CSng(m_ClientRectangle2.Height - 1) / CSng(m_TickHeight - 1)
+      m_TickWidth = CSng(m_ClientRectangle2.Height - 1) / CSng(Math.Max(m_TickHeight - 1, 1))
 
-      Dim valueRange As Single = (Me.Maximum - Me.Minimum)
+      Dim valueRange As Single = Math.Max(Me.Maximum - Me.Minimum, 1)
       m_PixelValue = m_RectDrawTrack.Height / valueRange
       If System.Windows.Forms.TrackBarRenderer.IsSupported Then
         m_ThumbPosRectangle.Size = System.Windows.Forms.TrackBarRenderer.GetRightPointingThumbSize(g, TrackBarThumbState.Normal)
@@ -963,7 +970,7 @@ Public Class NetTrackBar
   ''' Gets or sets the angle of gradient.
   ''' </summary>
   ''' <remarks></remarks>
-  <Browsable(True), Description("Gets/Sets the angle of the gradient."), DefaultValue(180.0!), Category("Appearance")> _
+  <Browsable(True), Description("Gets/Sets the angle of the gradient."), DefaultValue(90.0!), Category("Appearance")> _
   Public Property GradientAngle() As Single
     Get
       Return m_GradientAngle
@@ -1072,8 +1079,12 @@ Public Class NetTrackBar
       If m_Orientation = newValue Then Return
       m_Orientation = newValue
       ' Swapping width and height raises SizeChanged when they differ. OnSizeChanged then rebuilds
-      ' the layout for the new orientation.
+      ' the layout for the new orientation; a square control is rebuilt here.
       Me.Size = New Size(Me.Size.Height, Me.Size.Width)
+      If Me.Width = Me.Height Then
+        Me.InitValues()
+        Me.Control_Refresh()
+      End If
     End Set
   End Property
 
@@ -1158,9 +1169,9 @@ DefaultValue(0)> _
       Return m_CurrentValue
     End Get
     Set(ByVal newValue As Integer)
-      ' changed is decided before clamping. The clamped result is what gets stored in both
-      ' m_CurrentValue and m_Value.
-      Dim changed As Boolean = Me.m_CurrentValue <> newValue
+      ' changed compares the clamped value with the old one. The clamped result is what gets
+      ' stored in both m_CurrentValue and m_Value.
+      Dim changed As Boolean = Me.m_CurrentValue <> Math.Min(Math.Max(newValue, m_Minimum), m_Maximum)
       If newValue < Me.m_Minimum Then
         m_CurrentValue = m_Minimum
       ElseIf newValue > Me.m_Maximum Then
