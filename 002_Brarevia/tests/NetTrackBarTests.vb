@@ -33,6 +33,10 @@ Friend Class TestBar
         Me.OnMouseMove(New MouseEventArgs(MouseButtons.Left, 0, x, y, 0))
     End Sub
 
+    Friend Sub Up()
+        Me.OnMouseUp(New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+    End Sub
+
     Friend Sub Hover()
         Me.OnMouseEnter(EventArgs.Empty)
     End Sub
@@ -154,6 +158,8 @@ Public Class NetTrackBarTests
     <Fact>
     Public Sub RangeAndTickFrequencyKeepEachOtherInRange()
         Dim bar As New NetTrackBar()
+        bar.TickFrequency = 0
+        Assert.Equal(Enumerable.Range(0, 11), Ticks(bar))
         bar.TickFrequency = 3
         Assert.Equal(New Integer() {0, 3, 6, 10}, Ticks(bar))
         bar.Value = 8
@@ -208,6 +214,10 @@ Public Class NetTrackBarTests
     <Fact>
     Public Sub PressOnTheThumbDragsItAndStopsAtTheEnds()
         Dim bar As New TestBar()
+        Dim raised As New List(Of String)
+        AddHandler bar.MouseDown, Sub() raised.Add("Down")
+        AddHandler bar.MouseMove, Sub() raised.Add("Move")
+        AddHandler bar.MouseUp, Sub() raised.Add("Up")
         bar.Down(TrackStart, ThumbY)
         bar.Drag(TrackStart + 60, ThumbY)
         Assert.Equal(7, bar.Value)
@@ -219,6 +229,8 @@ Public Class NetTrackBarTests
         Assert.Equal(changes, bar.Changes)
         bar.Drag(-50, ThumbY)
         Assert.Equal(0, bar.Value)
+        bar.Up()
+        Assert.Equal(New String() {"Down", "Move", "Move", "Move", "Move", "Up"}, raised)
     End Sub
 
     <Fact>
@@ -228,6 +240,8 @@ Public Class NetTrackBarTests
         bar.Minimum = 20
         bar.Value = 25
         Assert.Equal(Normal.ToArgb(), ColorAt(bar, 52, ThumbY))
+        bar.Maximum = 20
+        Assert.Equal(Normal.ToArgb(), ColorAt(bar, TrackStart, ThumbY))
     End Sub
 
     <Fact>
