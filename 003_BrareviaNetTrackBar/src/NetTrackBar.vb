@@ -1169,9 +1169,9 @@ DefaultValue(0)> _
       Return m_CurrentValue
     End Get
     Set(ByVal newValue As Integer)
-      ' changed compares the clamped value with the old one. The clamped result is what gets
-      ' stored in both m_CurrentValue and m_Value.
-      Dim changed As Boolean = Me.m_CurrentValue <> Math.Min(Math.Max(newValue, m_Minimum), m_Maximum)
+      ' The old value is kept, so only a change of the clamped value raises the event. The clamped
+      ' result is what gets stored in both m_CurrentValue and m_Value.
+      Dim oldValue As Integer = Me.m_CurrentValue
       If newValue < Me.m_Minimum Then
         m_CurrentValue = m_Minimum
       ElseIf newValue > Me.m_Maximum Then
@@ -1182,7 +1182,7 @@ DefaultValue(0)> _
       ' m_Value mirrors m_CurrentValue. The keyboard and mouse helpers read and adjust m_Value,
       ' then hand it back through Value.
       m_Value = m_CurrentValue
-      If changed Then RaiseEvent ValueChanged(Me, New EventArgs)
+      If m_CurrentValue <> oldValue Then RaiseEvent ValueChanged(Me, New EventArgs)
       ' Uses the m_PixelValue from the last InitValues.
       Me.Calculate_ThumbXY()
       ' During a drag, repainting is left to the MouseClick_On* caller, so each mouse move ends in

@@ -352,8 +352,8 @@ Namespace Brarevia.NetTrackBar
                 Return Me.intValue
             End Get
             Set(ByVal value As Integer)
-                ' "changed" compares the clamped value with the old one.
-                Dim changed As Boolean = Not (Me.intValue = Math.Min(Math.Max(value, Me.intMinimum), Me.intMaximum))
+                ' The old value is kept, so only a change of the clamped value raises the event.
+                Dim oldValue As Integer = Me.intValue
                 If value < Me.intMinimum Then
                     Me.intValue = Me.intMinimum
                 ElseIf value > Me.intMaximum Then
@@ -364,7 +364,7 @@ Namespace Brarevia.NetTrackBar
                 ' The drag and keyboard logic reads intCurrentPosition, so it must stay equal to
                 ' intValue after every assignment.
                 Me.intCurrentPosition = Me.intValue
-                If changed Then
+                If Me.intValue <> oldValue Then
                     ' The event is raised before the thumb coordinates are updated, so handlers
                     ' still see the old thumb position.
                     RaiseEvent ValueChanged(Me, New EventArgs())
