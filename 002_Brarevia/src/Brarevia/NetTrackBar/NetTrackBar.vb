@@ -48,14 +48,14 @@ Namespace Brarevia.NetTrackBar
         Private bmpThumbHover As Image = Nothing
         Private bmpThumbImage As Image = Nothing
         Private bmpThumbPressed As Image = Nothing
-        Private rctSliderThumb As RectangleF = New Rectangle
+        Private rctSliderThumb As RectangleF = New RectangleF
         Private thumbStatus As ThumbState = ThumbState.Normal
         Private teTickAppearance As EdgeStyle = EdgeStyle.Etched
         Private intTickFrequency As Integer = 1
         Private intTickCount As Integer = 11
         Private sngLineSpacing As Single = 0
-        Private rctTopTickRectangle As Rectangle = New Rectangle
-        Private rctBottomTickRectangle As Rectangle = New Rectangle
+        Private rctBottomRightTickRectangle As Rectangle = New Rectangle
+        Private rctTopLeftTickRectangle As Rectangle = New Rectangle
         Private tsTickStyle As TickStyle = TickStyle.BottomRight
         Private lstTickPositions As List(Of Integer) = Nothing
         Private intTrackHeight As Integer = 4
@@ -369,7 +369,7 @@ Namespace Brarevia.NetTrackBar
                     ' still see the old thumb position.
                     RaiseEvent ValueChanged(Me, New EventArgs())
                 End If
-                Me.SetTruncatedCoordinates()
+                Me.SetThumbCoordinates()
                 ' While the thumb is pressed no redraw happens here. The mouse path redraws
                 ' through IncrementValue and DecrementValue.
                 If Not Me.IsThumbPressed() Then
@@ -554,17 +554,17 @@ Namespace Brarevia.NetTrackBar
             End If
             If Me.IsHorizontalTrackbar() Then
                 If Me.tsTickStyle = TickStyle.Both OrElse Me.tsTickStyle = TickStyle.BottomRight Then
-                    DrawNonVisualStyleTicks(g, Me.rctTopTickRectangle)
+                    DrawNonVisualStyleTicks(g, Me.rctBottomRightTickRectangle)
                 End If
                 If Me.tsTickStyle = TickStyle.Both OrElse Me.tsTickStyle = TickStyle.TopLeft Then
-                    DrawNonVisualStyleTicks(g, Me.rctBottomTickRectangle)
+                    DrawNonVisualStyleTicks(g, Me.rctTopLeftTickRectangle)
                 End If
             Else
                 If Me.tsTickStyle = TickStyle.Both OrElse Me.tsTickStyle = TickStyle.BottomRight Then
-                    DrawNonVisualStyleVertTicks(g, Me.rctTopTickRectangle)
+                    DrawNonVisualStyleVertTicks(g, Me.rctBottomRightTickRectangle)
                 End If
                 If Me.tsTickStyle = TickStyle.Both OrElse Me.tsTickStyle = TickStyle.TopLeft Then
-                    DrawNonVisualStyleVertTicks(g, Me.rctBottomTickRectangle)
+                    DrawNonVisualStyleVertTicks(g, Me.rctTopLeftTickRectangle)
                 End If
             End If
         End Sub
@@ -578,17 +578,17 @@ Namespace Brarevia.NetTrackBar
             End If
             If Me.IsHorizontalTrackbar() Then
                 If Me.tsTickStyle = TickStyle.Both OrElse Me.tsTickStyle = TickStyle.BottomRight Then
-                    TrackBarRenderer.DrawHorizontalTicks(g, Me.rctTopTickRectangle, Me.intTickCount, Me.teTickAppearance)
+                    TrackBarRenderer.DrawHorizontalTicks(g, Me.rctBottomRightTickRectangle, Me.intTickCount, Me.teTickAppearance)
                 End If
                 If Me.tsTickStyle = TickStyle.Both OrElse Me.tsTickStyle = TickStyle.TopLeft Then
-                    TrackBarRenderer.DrawHorizontalTicks(g, Me.rctBottomTickRectangle, Me.intTickCount, Me.teTickAppearance)
+                    TrackBarRenderer.DrawHorizontalTicks(g, Me.rctTopLeftTickRectangle, Me.intTickCount, Me.teTickAppearance)
                 End If
             Else
                 If Me.tsTickStyle = TickStyle.Both OrElse Me.tsTickStyle = TickStyle.BottomRight Then
-                    TrackBarRenderer.DrawVerticalTicks(g, Me.rctTopTickRectangle, Me.intTickCount, Me.teTickAppearance)
+                    TrackBarRenderer.DrawVerticalTicks(g, Me.rctBottomRightTickRectangle, Me.intTickCount, Me.teTickAppearance)
                 End If
                 If Me.tsTickStyle = TickStyle.Both OrElse Me.tsTickStyle = TickStyle.TopLeft Then
-                    TrackBarRenderer.DrawVerticalTicks(g, Me.rctBottomTickRectangle, Me.intTickCount, Me.teTickAppearance)
+                    TrackBarRenderer.DrawVerticalTicks(g, Me.rctTopLeftTickRectangle, Me.intTickCount, Me.teTickAppearance)
                 End If
             End If
         End Sub
@@ -773,7 +773,7 @@ Namespace Brarevia.NetTrackBar
         ''' <summary>
         ''' Returns the coordinate along the track axis: X for horizontal bars, Y for vertical ones.
         ''' </summary>
-        Private Function ThumbValue(ByVal p As Point) As Single
+        Private Function LocationOnTrack(ByVal p As Point) As Single
             Dim value As Single
             If Me.IsHorizontalTrackbar() Then
                 value = p.X
@@ -794,17 +794,16 @@ Namespace Brarevia.NetTrackBar
                 ' Fix truncates toward zero, so a point between two values maps to the lower one.
                 ' Example: x = 50 with padding 10 and 8.5 px per unit gives Minimum + 4.7, which
                 ' becomes Minimum + 4. Points at or before the track's start always give Minimum.
-                Dim result As Integer = Me.intMinimum + CInt(Fix(position / Me.sngPixelsPerUnit))
-                Return result
+                Return Me.intMinimum + CInt(Fix(position / Me.sngPixelsPerUnit))
             End If
             Return Me.intMinimum
         End Function
 
         Private Function GetStartingPosition() As Single
             If Me.IsHorizontalTrackbar() Then
-                Return Me.GetHorizontalTruncatedThumbPositionInPixels()
+                Return Me.GetHorizontalThumbPositionInPixels()
             Else
-                Return Me.GetVerticalTruncatedThumbPositionInPixels()
+                Return Me.GetVerticalThumbPositionInPixels()
             End If
         End Function
 
@@ -813,7 +812,7 @@ Namespace Brarevia.NetTrackBar
         ''' Example: 8.5 px per unit, value 4 above Minimum, padding 10 and an 11 px thumb give
         ''' 34 + 10 - 5.5 = 38.5.
         ''' </summary>
-        Private Function GetHorizontalTruncatedThumbPositionInPixels() As Single
+        Private Function GetHorizontalThumbPositionInPixels() As Single
             Dim rectangleHalfWidth As Single
             Dim value As Single = Me.sngPixelsPerUnit * (Me.intCurrentPosition - Me.intMinimum)
             value += Me.intSlitPadding
@@ -821,7 +820,7 @@ Namespace Brarevia.NetTrackBar
             Return value - rectangleHalfWidth
         End Function
 
-        Private Function GetVerticalTruncatedThumbPositionInPixels() As Single
+        Private Function GetVerticalThumbPositionInPixels() As Single
             Dim rectangleHalfHeight As Single
             Dim value As Single = Me.sngPixelsPerUnit * (Me.intCurrentPosition - Me.intMinimum)
             value += Me.intSlitPadding
@@ -832,7 +831,7 @@ Namespace Brarevia.NetTrackBar
         ''' <summary>
         ''' Returns the cached image for a state. Normal and None share the normal image.
         ''' </summary>
-        Private Function GetNonVisualStyleThumbImage(ByVal targetStatus As ThumbState) As Image
+        Private Function GetCachedThumbImage(ByVal targetStatus As ThumbState) As Image
             Select Case targetStatus
                 Case ThumbState.Pressed
                     Return Me.bmpThumbPressed
@@ -845,7 +844,7 @@ Namespace Brarevia.NetTrackBar
             End Select
         End Function
 
-        Private Sub SetNonVisualStyleThumbImage(ByVal targetStatus As ThumbState, ByVal img As Image)
+        Private Sub SetCachedThumbImage(ByVal targetStatus As ThumbState, ByVal img As Image)
             Select Case targetStatus
                 Case ThumbState.Pressed
                     Me.bmpThumbPressed = img
@@ -881,28 +880,27 @@ Namespace Brarevia.NetTrackBar
         ''' copy, which Cleanup disposes.
         ''' </summary>
         Private Function GetThumbImage(ByVal mode As ThumbState) As Image
-            Dim img As Bitmap = CType(Me.GetNonVisualStyleThumbImage(mode), Bitmap)
+            Dim img As Bitmap = CType(Me.GetCachedThumbImage(mode), Bitmap)
 
             If img Is Nothing Then
                 img = CType(Me.GetResourceThumbImage(mode), Bitmap)
                 img = TransparentBitmap(img)
-                Me.SetNonVisualStyleThumbImage(mode, img)
+                Me.SetCachedThumbImage(mode, img)
             End If
 
             Return img
         End Function
 
-        Private Function IntersectsWithThumb(ByVal p As Point) As Boolean
+        Private Function CanValueChange(ByVal p As Point) As Boolean
 
-            ' The name suggests a hit test, but this returns True when the pointer is on a side
-            ' the thumb can still move toward. Past the thumb's pixel position it is True only
-            ' below Maximum, and before it only above Minimum. A drag beyond an end therefore
-            ' stops producing value changes.
-            If Me.intCurrentPosition < Me.Maximum AndAlso Me.ThumbValue(p) > Me.GetStartingPosition() Then
+            ' True when the pointer is on a side the thumb can still move toward. Past the thumb's
+            ' pixel position it is True only below Maximum, and before it only above Minimum. A
+            ' drag beyond an end therefore stops producing value changes.
+            If Me.intCurrentPosition < Me.Maximum AndAlso Me.LocationOnTrack(p) > Me.GetStartingPosition() Then
                 Return True
             End If
 
-            If Me.intCurrentPosition > Me.Minimum AndAlso Me.ThumbValue(p) < Me.GetStartingPosition() Then
+            If Me.intCurrentPosition > Me.Minimum AndAlso Me.LocationOnTrack(p) < Me.GetStartingPosition() Then
                 Return True
             End If
 
@@ -932,7 +930,7 @@ Namespace Brarevia.NetTrackBar
 
             ' The resource image is copied, never altered, so only the copy gets the transparent
             ' key.
-            Dim returnValue As New Bitmap(CType(source, Image))
+            Dim returnValue As New Bitmap(source)
             returnValue.MakeTransparent(Color.Fuchsia)
             Return returnValue
         End Function
@@ -1055,11 +1053,9 @@ Namespace Brarevia.NetTrackBar
         Private Sub InitializeTickFrequency()
             Me.intTickCount = 0
             Me.lstTickPositions = New List(Of Integer)
-            Dim start As Integer = Me.intMinimum
-            Dim [end] As Integer = Me.intMaximum
 
             ' A frequency below 1 steps by 1, so the loop always ends.
-            For position As Integer = start To [end] Step Math.Max(Me.intTickFrequency, 1)
+            For position As Integer = Me.intMinimum To Me.intMaximum Step Math.Max(Me.intTickFrequency, 1)
                 Me.lstTickPositions.Add(position)
                 Me.intTickCount += 1
             Next position
@@ -1075,24 +1071,21 @@ Namespace Brarevia.NetTrackBar
         ''' Initialize Size method
         ''' </summary>
         Private Sub InitializeSize()
-            Dim newSize As Size
             If Me.IsHorizontalTrackbar() Then
                 ' Default sizes are 105 x 45, swapped to 45 x 105 for a vertical bar.
-                newSize = New Size(105, 45)
-                Me.Size = newSize
+                Me.Size = New Size(105, 45)
             Else
-                newSize = New Size(45, 105) 'Vertical Trackbar
-                Me.Size = newSize
+                Me.Size = New Size(45, 105) 'Vertical Trackbar
             End If
         End Sub
 
         Private Sub RecalculateLayout()
             ' Fills the image cache for all four states before layout. After this, painting reads
             ' the cached copies.
-            Dim imgDisabled As Image = Me.GetThumbImage(ThumbState.Disabled)
-            Dim imgNormal As Image = Me.GetThumbImage(ThumbState.Normal)
-            Dim imgPressed As Image = Me.GetThumbImage(ThumbState.Pressed)
-            Dim imgHover As Image = Me.GetThumbImage(ThumbState.Hover)
+            Me.GetThumbImage(ThumbState.Disabled)
+            Me.GetThumbImage(ThumbState.Normal)
+            Me.GetThumbImage(ThumbState.Pressed)
+            Me.GetThumbImage(ThumbState.Hover)
             Me.InitializeTickFrequency()
             If Me.IsHorizontalTrackbar() Then
                 Me.HorizontalTrackbar()
@@ -1113,28 +1106,27 @@ Namespace Brarevia.NetTrackBar
                 Me.rctTrackRectangle.Width = Me.ClientRectangle.Width - (Me.intSlitPadding * 2)
                 Me.rctTrackRectangle.Height = Me.intTrackHeight
 
-                'Set the top tick rectangle
-                Me.rctTopTickRectangle.X = Me.rctTrackRectangle.X
-                ' In horizontal layout the "top" tick rectangle actually lies 8 px below the track
-                ' and is used for BottomRight ticks. The "bottom" one lies 8 px above it and is
-                ' used for TopLeft. Example: track Y 22 puts them at 30 and 14.
-                Me.rctTopTickRectangle.Y = Me.rctTrackRectangle.Y + 8
-                Me.rctTopTickRectangle.Width = Me.rctTrackRectangle.Width
-                Me.rctTopTickRectangle.Height = 4
+                'Set the bottom-right tick rectangle
+                Me.rctBottomRightTickRectangle.X = Me.rctTrackRectangle.X
+                ' In horizontal layout the BottomRight ticks lie 8 px below the track and the
+                ' TopLeft ticks 8 px above it. Example: track Y 22 puts them at 30 and 14.
+                Me.rctBottomRightTickRectangle.Y = Me.rctTrackRectangle.Y + 8
+                Me.rctBottomRightTickRectangle.Width = Me.rctTrackRectangle.Width
+                Me.rctBottomRightTickRectangle.Height = 4
 
-                'Set the bottom tick rectangle
-                Me.rctBottomTickRectangle = Me.rctTopTickRectangle
-                Me.rctBottomTickRectangle.Y = Me.rctTrackRectangle.Y - 8
+                'Set the top-left tick rectangle
+                Me.rctTopLeftTickRectangle = Me.rctBottomRightTickRectangle
+                Me.rctTopLeftTickRectangle.Y = Me.rctTrackRectangle.Y - 8
 
                 'Determine spacing between the individual tickmarks
-                Me.sngLineSpacing = CSng(Me.rctTopTickRectangle.Width - 1) / CSng(Math.Max(Me.intTickCount - 1, 1))
+                Me.sngLineSpacing = CSng(Me.rctBottomRightTickRectangle.Width - 1) / CSng(Math.Max(Me.intTickCount - 1, 1))
 
                 'Set a convenient relationship between pixels per unit
                 ' A range of 0 counts as 1, so the thumb sits at the track's start.
-                Dim paddedLineSpacing As Single = Math.Max(Me.Maximum - Me.Minimum, 1)
-                ' paddedLineSpacing is a Single, so this is a floating division. Example: the
+                Dim valueRange As Single = Math.Max(Me.Maximum - Me.Minimum, 1)
+                ' valueRange is a Single, so this is a floating division. Example: the
                 ' default 105 px width leaves an 85 px track; 85 / (10 - 0) = 8.5 px per unit.
-                Me.sngPixelsPerUnit = Me.rctTrackRectangle.Width / paddedLineSpacing
+                Me.sngPixelsPerUnit = Me.rctTrackRectangle.Width / valueRange
 
                 'Next the frame needs to be set
                 If TrackBarRenderer.IsSupported Then
@@ -1144,8 +1136,8 @@ Namespace Brarevia.NetTrackBar
                 End If
 
                 'Set the Slider Thumb Coordinates
-                Me.SetTruncatedCoordinates()
-                ' SetTruncatedCoordinates, called just above, centres the thumb using half its
+                Me.SetThumbCoordinates()
+                ' SetThumbCoordinates, called just above, centres the thumb using half its
                 ' width, so the thumb size has to be assigned before it. Only X comes from the
                 ' value; Y is fixed 8 px above the track's top edge. With the default 45 px height
                 ' the track Y is 22, so the thumb Y is 14.
@@ -1165,24 +1157,24 @@ Namespace Brarevia.NetTrackBar
                 Me.rctTrackRectangle.Width = Me.intTrackHeight
                 Me.rctTrackRectangle.Height = Me.ClientRectangle.Height - (Me.intSlitPadding * 2)
 
-                'Set the top tick rectangle
-                Me.rctTopTickRectangle.Y = Me.rctTrackRectangle.Y
-                ' Vertical counterpart: the "top" rectangle is 8 px right of the track, for
-                ' BottomRight ticks. The "bottom" one is 8 px left of it, for TopLeft ticks.
-                Me.rctTopTickRectangle.X = Me.rctTrackRectangle.X + 8
-                Me.rctTopTickRectangle.Width = 4
-                Me.rctTopTickRectangle.Height = Me.rctTrackRectangle.Height
+                'Set the bottom-right tick rectangle
+                Me.rctBottomRightTickRectangle.Y = Me.rctTrackRectangle.Y
+                ' Vertical counterpart: the BottomRight ticks lie 8 px right of the track, the
+                ' TopLeft ticks 8 px left of it.
+                Me.rctBottomRightTickRectangle.X = Me.rctTrackRectangle.X + 8
+                Me.rctBottomRightTickRectangle.Width = 4
+                Me.rctBottomRightTickRectangle.Height = Me.rctTrackRectangle.Height
 
-                'Set the bottom tick rectangle
-                Me.rctBottomTickRectangle = Me.rctTopTickRectangle
-                Me.rctBottomTickRectangle.X = Me.rctTrackRectangle.X - 8
+                'Set the top-left tick rectangle
+                Me.rctTopLeftTickRectangle = Me.rctBottomRightTickRectangle
+                Me.rctTopLeftTickRectangle.X = Me.rctTrackRectangle.X - 8
 
                 'Determine spacing between the individual tickmarks
-                Me.sngLineSpacing = CSng(Me.rctTopTickRectangle.Height - 1) / CSng(Math.Max(Me.intTickCount - 1, 1))
+                Me.sngLineSpacing = CSng(Me.rctBottomRightTickRectangle.Height - 1) / CSng(Math.Max(Me.intTickCount - 1, 1))
 
                 'Set a convenient relationship between pixels per unit
-                Dim paddedLineSpacing As Single = Math.Max(Me.Maximum - Me.Minimum, 1)
-                Me.sngPixelsPerUnit = Me.rctTrackRectangle.Height / paddedLineSpacing
+                Dim valueRange As Single = Math.Max(Me.Maximum - Me.Minimum, 1)
+                Me.sngPixelsPerUnit = Me.rctTrackRectangle.Height / valueRange
 
                 'Next the frame needs to be set
                 If TrackBarRenderer.IsSupported Then
@@ -1192,7 +1184,7 @@ Namespace Brarevia.NetTrackBar
                 End If
 
                 'Set the Slider Thumb Coordinates
-                Me.SetTruncatedCoordinates()
+                Me.SetThumbCoordinates()
                 ' The vertical thumb is placed 8 px left of the track's left edge, and Y follows
                 ' the value.
                 Me.rctSliderThumb.X = Me.rctTrackRectangle.X - 8
@@ -1202,11 +1194,11 @@ Namespace Brarevia.NetTrackBar
         ''' <summary>
         ''' sets the position of the slider thumb
         ''' </summary>
-        Private Sub SetTruncatedCoordinates()
+        Private Sub SetThumbCoordinates()
             If Me.IsHorizontalTrackbar() Then
-                Me.rctSliderThumb.X = Me.GetHorizontalTruncatedThumbPositionInPixels()
+                Me.rctSliderThumb.X = Me.GetHorizontalThumbPositionInPixels()
             Else
-                Me.rctSliderThumb.Y = Me.GetVerticalTruncatedThumbPositionInPixels()
+                Me.rctSliderThumb.Y = Me.GetVerticalThumbPositionInPixels()
             End If
         End Sub
 
@@ -1244,7 +1236,7 @@ Namespace Brarevia.NetTrackBar
             MyBase.OnMouseDown(e)
             ' Taking focus lets the keys handled in ProcessCmdKey reach this control after a
             ' click.
-            Dim focused As Boolean = Me.Focus()
+            Me.Focus()
             ' A press on the thumb starts a drag. A press elsewhere on the track moves one
             ' LargeChange toward the click. A click exactly on the thumb's starting pixel does
             ' nothing.
@@ -1256,9 +1248,9 @@ Namespace Brarevia.NetTrackBar
                 If Me.IsThumbHidden() Then
                     Exit Sub
                 End If
-                If Me.ThumbValue(e.Location) > Me.GetStartingPosition() Then
+                If Me.LocationOnTrack(e.Location) > Me.GetStartingPosition() Then
                     Me.IncrementValue(Me.LargeChange)
-                ElseIf Me.ThumbValue(e.Location) < Me.GetStartingPosition() Then
+                ElseIf Me.LocationOnTrack(e.Location) < Me.GetStartingPosition() Then
                     Me.DecrementValue(Me.LargeChange)
                 End If
             End If
@@ -1291,7 +1283,7 @@ Namespace Brarevia.NetTrackBar
             If Me.IsThumbPressed() Then
                 ' A drag past a limit does nothing unless the background is transparent. In that
                 ' case the control is redrawn so the parent behind it is refreshed.
-                If Not Me.IntersectsWithThumb(e.Location) Then
+                If Not Me.CanValueChange(e.Location) Then
                     If Me.BackColor = Color.Transparent Then
                         Me.Redraw()
                         Exit Sub
@@ -1302,11 +1294,9 @@ Namespace Brarevia.NetTrackBar
                     ' and Maximum and raise ValueChanged through the Value setter.
                     Dim newValue As Integer = Me.GetValueFromPoint(e.Location)
                     If newValue > Me.intCurrentPosition Then
-                        Dim increase As Integer = newValue - Me.intCurrentPosition
-                        Me.IncrementValue(increase)
+                        Me.IncrementValue(newValue - Me.intCurrentPosition)
                     Else
-                        Dim decrease As Integer = Me.intCurrentPosition - newValue
-                        Me.DecrementValue(decrease)
+                        Me.DecrementValue(Me.intCurrentPosition - newValue)
                     End If
                     If e.Button = MouseButtons.Left Then
                         If Me.blnShowTooltip Then
