@@ -14,22 +14,15 @@ Public Class NetTrackBar
   ''' <remarks></remarks>
   Dim m_Value As Integer = 0, m_GradientAngle As Single = 90, m_GradientColor As Color = Color.FromKnownColor(KnownColor.ControlLightLight), m_GradientEnabled As Boolean = False
   Dim m_LargeChange As Integer = 5, m_Maximum As Integer = 10, m_Minimum As Integer = 0, m_Orientation As Windows.Forms.Orientation = Windows.Forms.Orientation.Horizontal
-  Dim m_SmallChange As Integer = 1, m_ShowTooltip As Boolean = True, m_PixelValue As Single = 0
+  Dim m_SmallChange As Integer = 1, m_ShowTooltip As Boolean = True, m_PixelsPerUnit As Single = 0
   Dim m_ThumbDisabledImage, m_ThumbHoverImage, m_ThumbImage, m_ThumbPressedImage As Image
   Dim m_ThumbPosRectangle As RectangleF
   Dim m_ControlMode As ControlMode = ControlMode.Normal
   Dim m_TickAppearance As EdgeStyle = EdgeStyle.Etched, m_TickFrequency As Integer = 1
-  ''' <summary>
-  ''' m_TickHeight holds the tick count from GetTickWidth; m_TickWidth holds the pixel spacing
-  ''' between ticks.
-  ''' </summary>
-  Dim m_TickHeight As Integer = 11, m_TickWidth As Single = 0
-  Dim m_ClientRectangle2, m_RectTicks As Rectangle, m_TickStyle As Windows.Forms.TickStyle = Windows.Forms.TickStyle.BottomRight
+  Dim m_TickCount As Integer = 11, m_TickSpacing As Single = 0
+  Dim m_RectBottomRightTicks, m_RectTopLeftTicks As Rectangle, m_TickStyle As Windows.Forms.TickStyle = Windows.Forms.TickStyle.BottomRight
   Dim m_ArrTickPos As List(Of Integer)
-  ''' <summary>
-  ''' m_IndentHeight is the margin at each end of the track. m_ThumbWidth is the track's thickness.
-  ''' </summary>
-  Dim m_ThumbWidth As Integer = 4, m_IndentHeight As Integer = 10, m_RectDrawTrack As Rectangle
+  Dim m_TrackThickness As Integer = 4, m_TrackIndent As Integer = 10, m_RectDrawTrack As Rectangle
   ''' <summary>
   ''' Owned by this control and disposed in DisposeGraphics.
   ''' </summary>
@@ -62,7 +55,7 @@ Public Class NetTrackBar
   ''' Returns the coordinate of the specified location along the track.
   ''' </summary>
   ''' <returns></returns>
-  Private Function Get_ThumbCenter(ByVal pt As Point) As Single
+  Private Function Get_LocationOnTrack(ByVal pt As Point) As Single
     ' Projects a point onto the track axis so comparisons work for either orientation.
     If Me.IsOrientationHorizontal Then
       Return pt.X
@@ -90,11 +83,11 @@ Public Class NetTrackBar
   ''' </summary>
   ''' <returns></returns>
   Private Function Get_ThumbX() As Single
-    Dim p As Single
-    p = m_ThumbPosRectangle.Width / 2
+    Dim halfWidth As Single
+    halfWidth = m_ThumbPosRectangle.Width / 2
     ' Left edge that centres the thumb on the value's position past the indent. Example: value 4
     ' above Minimum, 8.5 px per unit, indent 10, thumb width 11 gives 34 + 10 - 5.5 = 38.5.
-    Return m_PixelValue * (m_Value - m_Minimum) + m_IndentHeight - p
+    Return m_PixelsPerUnit * (m_Value - m_Minimum) + m_TrackIndent - halfWidth
   End Function
 
   ''' <summary>
@@ -102,12 +95,12 @@ Public Class NetTrackBar
   ''' </summary>
   ''' <returns></returns>
   Private Function Get_ThumbY() As Single
-    Dim p As Single
-    p = m_ThumbPosRectangle.Height / 2
-    Return m_PixelValue * (m_Value - m_Minimum) + m_IndentHeight - p
+    Dim halfHeight As Single
+    halfHeight = m_ThumbPosRectangle.Height / 2
+    Return m_PixelsPerUnit * (m_Value - m_Minimum) + m_TrackIndent - halfHeight
   End Function
 
-  Private Function Get_ThumbImage(ByVal state As ControlMode) As Image
+  Private Function Get_CachedThumbImage(ByVal state As ControlMode) As Image
     Select Case state
       Case ControlMode.Hover
         Return m_ThumbHoverImage
@@ -134,7 +127,7 @@ Public Class NetTrackBar
   End Function
 
   Private Function Get_ThumbImage() As Image
-    Return Get_ResizedThumbImage(Me.m_ControlMode)
+    Return Get_TransparentThumbImage(Me.m_ControlMode)
   End Function
 
   ''' <summary>
@@ -144,28 +137,27 @@ Public Class NetTrackBar
   Private Function Get_ValueFromLocation(ByVal pt As Point) As Integer
     Dim m As Single
     If Me.IsOrientationHorizontal Then
-      m = pt.X - m_IndentHeight
+      m = pt.X - m_TrackIndent
     Else
-      m = pt.Y - m_IndentHeight
+      m = pt.Y - m_TrackIndent
     End If
     If m > 0 Then
       ' Fix truncates toward zero. Example: x = 40 past an indent of 10 at 8.5 px per unit gives
       ' Minimum + 3.53, so Minimum + 3.
-      Dim iVal As Integer = m_Minimum + CInt(Fix(m / m_PixelValue))
-      Return iVal
+      Return m_Minimum + CInt(Fix(m / m_PixelsPerUnit))
     End If
     ' Points at or before the track's start map to Minimum.
     Return m_Minimum
   End Function
 
-  Private Function Get_ResizedThumbImage(ByVal state As ControlMode) As Image
+  Private Function Get_TransparentThumbImage(ByVal state As ControlMode) As Image
     ' Images are loaded lazily from resources, and fuchsia pixels are made transparent. The copy
-    ' is cached through Set_ThumbImage, so later calls return the cached image.
-    Dim thumb As Bitmap = CType(Get_ThumbImage(state), Bitmap)
+    ' is cached through Set_CachedThumbImage, so later calls return the cached image.
+    Dim thumb As Bitmap = CType(Get_CachedThumbImage(state), Bitmap)
     If thumb Is Nothing Then
       thumb = CType(Get_DefaultThumbImage(state), Bitmap)
       thumb = MakeTransparent(thumb)
-      Set_ThumbImage(state, thumb)
+      Set_CachedThumbImage(state, thumb)
     End If
     Return thumb
   End Function
@@ -179,12 +171,12 @@ Public Class NetTrackBar
     ' A drag may only move in a direction the value can still go. For example, at Maximum, pulling
     ' further right returns False.
     If m_Value < Me.Maximum Then
-      If Me.Get_ThumbCenter(pt) > Me.Get_ThumbPosition() Then
+      If Me.Get_LocationOnTrack(pt) > Me.Get_ThumbPosition() Then
         Return True
       End If
     End If
     If m_Value > Me.Minimum Then
-      If Me.Get_ThumbCenter(pt) < Me.Get_ThumbPosition() Then
+      If Me.Get_LocationOnTrack(pt) < Me.Get_ThumbPosition() Then
         Return True
       End If
     End If
@@ -228,33 +220,33 @@ Public Class NetTrackBar
   Private Function CheckKey(ByVal key As Keys) As Boolean
     Select Case key
       Case Keys.PageUp
-        MouseClick_OnIncrement(Me.LargeChange)
+        Value_Increment(Me.LargeChange)
         Return True
       Case Keys.PageDown
-        MouseClick_OnDecrement(Me.LargeChange)
+        Value_Decrement(Me.LargeChange)
         Return True
       Case Keys.Left
         ' Arrow keys across the orientation still return True. They are swallowed without changing
         ' the value.
         If Me.IsOrientationHorizontal Then
-          MouseClick_OnDecrement(Me.SmallChange)
+          Value_Decrement(Me.SmallChange)
         End If
         Return True
       Case Keys.Right
         If Me.IsOrientationHorizontal Then
-          MouseClick_OnIncrement(Me.SmallChange)
+          Value_Increment(Me.SmallChange)
         End If
         Return True
       Case Keys.Up
         ' Vertically the value grows downward (Get_ThumbY increases with it), so Up decrements and
         ' Down increments.
         If Not Me.IsOrientationHorizontal Then
-          MouseClick_OnDecrement(Me.SmallChange)
+          Value_Decrement(Me.SmallChange)
         End If
         Return True
       Case Keys.Down
         If Not Me.IsOrientationHorizontal Then
-          MouseClick_OnIncrement(Me.SmallChange)
+          Value_Increment(Me.SmallChange)
         End If
         Return True
       Case Keys.Home
@@ -267,19 +259,18 @@ Public Class NetTrackBar
     Return False
   End Function
 
-  Private Sub GetTickWidth()
-    m_TickHeight = 0
+  Private Sub Calculate_TickPositions()
+    m_TickCount = 0
     m_ArrTickPos = New List(Of Integer)
-    Dim s As Integer = m_Minimum, e As Integer = m_Maximum, i As Integer = Math.Max(m_TickFrequency, 1)
     ' Walks Minimum..Maximum in TickFrequency steps, collecting tick values and counting them into
-    ' m_TickHeight. The loop needs a positive step to end, so a frequency below 1 steps by 1.
-    For tickLocation As Integer = s To e Step i
+    ' m_TickCount. The loop needs a positive step to end, so a frequency below 1 steps by 1.
+    For tickLocation As Integer = m_Minimum To m_Maximum Step Math.Max(m_TickFrequency, 1)
       Me.m_ArrTickPos.Add(tickLocation)
-      m_TickHeight += 1
+      m_TickCount += 1
     Next
     ' Replaces the last stepped tick with Maximum so the final tick always sits at the end of the
     ' track. Example: 0..10 step 3 gives 0,3,6,9, which becomes 0,3,6,10, with a count of 4.
-    Me.m_ArrTickPos.RemoveAt(m_TickHeight - 1)
+    Me.m_ArrTickPos.RemoveAt(m_TickCount - 1)
     Me.m_ArrTickPos.Add(m_Maximum)
   End Sub
 
@@ -287,7 +278,7 @@ Public Class NetTrackBar
   ''' Change control's Value with the specified interval. Thumb move in this direction.
   ''' </summary>
   ''' <param name="interval">Interval to decrement the value at.</param>
-  Private Sub MouseClick_OnDecrement(ByVal interval As Integer)
+  Private Sub Value_Decrement(ByVal interval As Integer)
     If m_Value > Me.Minimum Then
       Me.Reset_ThumbArea()
       Me.m_Value -= interval
@@ -304,7 +295,7 @@ Public Class NetTrackBar
   ''' Change control's Value with the specified interval. Thumb move in this direction.
   ''' </summary>
   ''' <param name="interval">Interval to increment the value at.</param>
-  Private Sub MouseClick_OnIncrement(ByVal interval As Integer)
+  Private Sub Value_Increment(ByVal interval As Integer)
     If m_Value < Me.Maximum Then
       Me.Reset_ThumbArea()
       Me.m_Value += interval
@@ -368,9 +359,9 @@ Public Class NetTrackBar
   ''' <param name="v">Rectangle of the ticks.</param>
   ''' <remarks></remarks>
   Private Sub DrawTickV(ByVal g As Graphics, ByVal v As Rectangle)
-    For sTickLocation As Integer = 0 To m_TickHeight - 1
+    For tickIndex As Integer = 0 To m_TickCount - 1
       Dim x As Single = v.X
-      x += m_TickWidth * sTickLocation
+      x += m_TickSpacing * tickIndex
       Using p As New Pen(Color.White, 2)
         p.EndCap = LineCap.Round
         g.DrawLine(p, x, v.Y, x, v.Y + v.Height)
@@ -387,17 +378,17 @@ Public Class NetTrackBar
     If Not Me.TickStyle = Windows.Forms.TickStyle.None Then
       If Me.IsOrientationHorizontal Then
         If m_TickStyle = Windows.Forms.TickStyle.Both OrElse m_TickStyle = Windows.Forms.TickStyle.BottomRight Then
-          Me.DrawTickV(g, m_ClientRectangle2)
+          Me.DrawTickV(g, m_RectBottomRightTicks)
         End If
         If m_TickStyle = Windows.Forms.TickStyle.Both OrElse m_TickStyle = Windows.Forms.TickStyle.TopLeft Then
-          Me.DrawTickV(g, m_RectTicks)
+          Me.DrawTickV(g, m_RectTopLeftTicks)
         End If
       Else
         If m_TickStyle = Windows.Forms.TickStyle.Both OrElse m_TickStyle = Windows.Forms.TickStyle.BottomRight Then
-          Me.DrawTickH(g, m_ClientRectangle2)
+          Me.DrawTickH(g, m_RectBottomRightTicks)
         End If
         If m_TickStyle = Windows.Forms.TickStyle.Both OrElse m_TickStyle = Windows.Forms.TickStyle.TopLeft Then
-          Me.DrawTickH(g, m_RectTicks)
+          Me.DrawTickH(g, m_RectTopLeftTicks)
         End If
       End If
     End If
@@ -478,18 +469,17 @@ Public Class NetTrackBar
     If Not Me.TickStyle = Windows.Forms.TickStyle.None Then
       If Me.IsOrientationHorizontal Then
         If m_TickStyle = Windows.Forms.TickStyle.Both OrElse m_TickStyle = Windows.Forms.TickStyle.BottomRight Then
-          ' m_TickHeight is passed here as the number of ticks.
-          System.Windows.Forms.TrackBarRenderer.DrawHorizontalTicks(g, m_ClientRectangle2, m_TickHeight, m_TickAppearance)
+          System.Windows.Forms.TrackBarRenderer.DrawHorizontalTicks(g, m_RectBottomRightTicks, m_TickCount, m_TickAppearance)
         End If
         If m_TickStyle = Windows.Forms.TickStyle.Both OrElse m_TickStyle = Windows.Forms.TickStyle.TopLeft Then
-          System.Windows.Forms.TrackBarRenderer.DrawHorizontalTicks(g, m_RectTicks, m_TickHeight, m_TickAppearance)
+          System.Windows.Forms.TrackBarRenderer.DrawHorizontalTicks(g, m_RectTopLeftTicks, m_TickCount, m_TickAppearance)
         End If
       Else
         If m_TickStyle = Windows.Forms.TickStyle.Both OrElse m_TickStyle = Windows.Forms.TickStyle.BottomRight Then
-          System.Windows.Forms.TrackBarRenderer.DrawVerticalTicks(g, m_ClientRectangle2, m_TickHeight, m_TickAppearance)
+          System.Windows.Forms.TrackBarRenderer.DrawVerticalTicks(g, m_RectBottomRightTicks, m_TickCount, m_TickAppearance)
         End If
         If m_TickStyle = Windows.Forms.TickStyle.Both OrElse m_TickStyle = Windows.Forms.TickStyle.TopLeft Then
-          System.Windows.Forms.TrackBarRenderer.DrawVerticalTicks(g, m_RectTicks, m_TickHeight, m_TickAppearance)
+          System.Windows.Forms.TrackBarRenderer.DrawVerticalTicks(g, m_RectTopLeftTicks, m_TickCount, m_TickAppearance)
         End If
       End If
     End If
@@ -538,9 +528,9 @@ Public Class NetTrackBar
   ''' <param name="v">Rectangle of the ticks.</param>
   ''' <remarks></remarks>
   Private Sub DrawTickH(ByVal g As Graphics, ByVal v As Rectangle)
-    For sTickLocation As Integer = 0 To m_TickHeight - 1
+    For tickIndex As Integer = 0 To m_TickCount - 1
       Dim y As Single = v.Y
-      y += m_TickWidth * sTickLocation
+      y += m_TickSpacing * tickIndex
       Dim x As Single = v.X
       Using p As New Pen(Color.White, 2)
         p.EndCap = LineCap.Round
@@ -550,7 +540,7 @@ Public Class NetTrackBar
   End Sub
 
   Private Sub Reset_ThumbArea()
-    Dim t As ControlMode = Me.m_ControlMode
+    Dim oldMode As ControlMode = Me.m_ControlMode
     ' Hidden lasts only for this call; the previous mode is always restored below.
     m_ControlMode = ControlMode.Hidden
 
@@ -561,7 +551,7 @@ Public Class NetTrackBar
     If Me.BackColor = Color.Transparent Then r.Offset(Me.Location)
     Invalidate_Control(r)
 
-    m_ControlMode = t
+    m_ControlMode = oldMode
   End Sub
 
   Private Sub Minimum_Click()
@@ -641,7 +631,7 @@ Public Class NetTrackBar
     Else
       Me.m_ControlMode = ControlMode.Normal
     End If
-    Me.Control_InvalidateAndRefresh()
+    Me.Control_InvalidateBounds()
   End Sub
 
   ''' <summary>
@@ -653,7 +643,7 @@ Public Class NetTrackBar
     MyBase.OnMouseDown(e)
 
     'otherwise get focus and ...
-    Dim hasFocus As Boolean = Me.Focus()
+    Me.Focus()
 
     ' A press on the thumb starts a drag. A press elsewhere pages by LargeChange toward the
     ' pointer. A press exactly at the thumb position does nothing.
@@ -663,10 +653,10 @@ Public Class NetTrackBar
       ' No paging while a drag is already in progress or the thumb is hidden.
       If Me.IsOnPressedState Then Return
       If Me.IsThumbHidden Then Return
-      If Me.Get_ThumbCenter(e.Location) > Me.Get_ThumbPosition Then
-        Me.MouseClick_OnIncrement(Me.LargeChange)
-      ElseIf Me.Get_ThumbCenter(e.Location) < Me.Get_ThumbPosition Then
-        Me.MouseClick_OnDecrement(Me.LargeChange)
+      If Me.Get_LocationOnTrack(e.Location) > Me.Get_ThumbPosition Then
+        Me.Value_Increment(Me.LargeChange)
+      ElseIf Me.Get_LocationOnTrack(e.Location) < Me.Get_ThumbPosition Then
+        Me.Value_Decrement(Me.LargeChange)
       End If
     End If
   End Sub
@@ -709,18 +699,14 @@ Public Class NetTrackBar
           Return
         End If
       Else
-        Dim v1 As Integer = Me.Get_ValueFromLocation(e.Location)
+        Dim newValue As Integer = Me.Get_ValueFromLocation(e.Location)
 
         ' The move is applied as a difference through the increment and decrement helpers, which
         ' share their clamping and refresh. Equal values take the decrement branch with 0.
-        If v1 > Me.m_Value Then
-          'increment
-          Dim v As Integer = v1 - Me.m_Value
-          MouseClick_OnIncrement(v)
+        If newValue > Me.m_Value Then
+          Value_Increment(newValue - Me.m_Value)
         Else
-          'decrement
-          Dim v As Integer = Me.m_Value - v1
-          MouseClick_OnDecrement(v)
+          Value_Decrement(Me.m_Value - newValue)
         End If
 
         If e.Button = Windows.Forms.MouseButtons.Left Then
@@ -806,11 +792,11 @@ Public Class NetTrackBar
   ''' <summary>
   ''' Invalidates the area of the control.
   ''' </summary>
-  Private Sub Control_InvalidateAndRefresh()
+  Private Sub Control_InvalidateBounds()
     Me.Control_Invalidate()
   End Sub
 
-  Private Sub Set_ThumbImage(ByVal mode As ControlMode, ByVal thumb As Image)
+  Private Sub Set_CachedThumbImage(ByVal mode As ControlMode, ByVal thumb As Image)
     Select Case mode
       Case ControlMode.Pressed
         m_ThumbPressedImage = thumb
@@ -836,28 +822,28 @@ Public Class NetTrackBar
   Private Sub Rect_Assign_Horizontal()
     Using g As Graphics = Me.CreateGraphics()
       'set all rectangles
-      m_RectDrawTrack.X = Me.ClientRectangle.X + m_IndentHeight
+      m_RectDrawTrack.X = Me.ClientRectangle.X + m_TrackIndent
       ' Integer division. Example: height 45 puts the track at y = 22, the tick rows at 30 and 14,
       ' and the thumb top at 14.
       m_RectDrawTrack.Y = Me.ClientRectangle.Height \ 2
-      m_RectDrawTrack.Width = Me.ClientRectangle.Width - (m_IndentHeight * 2)
-      m_RectDrawTrack.Height = m_ThumbWidth
+      m_RectDrawTrack.Width = Me.ClientRectangle.Width - (m_TrackIndent * 2)
+      m_RectDrawTrack.Height = m_TrackThickness
 
-      m_ClientRectangle2.X = m_RectDrawTrack.X
-      m_ClientRectangle2.Y = m_RectDrawTrack.Y + 8
-      m_ClientRectangle2.Width = m_RectDrawTrack.Width
-      m_ClientRectangle2.Height = 4
-      m_RectTicks = m_ClientRectangle2
-      m_RectTicks.Y = m_RectDrawTrack.Y - 8
+      m_RectBottomRightTicks.X = m_RectDrawTrack.X
+      m_RectBottomRightTicks.Y = m_RectDrawTrack.Y + 8
+      m_RectBottomRightTicks.Width = m_RectDrawTrack.Width
+      m_RectBottomRightTicks.Height = 4
+      m_RectTopLeftTicks = m_RectBottomRightTicks
+      m_RectTopLeftTicks.Y = m_RectDrawTrack.Y - 8
 
-      ' Pixel spacing between m_TickHeight ticks across the tick row. Example: width 105, indent
+      ' Pixel spacing between m_TickCount ticks across the tick row. Example: width 105, indent
       ' 10 gives an 85 px row; 11 ticks give 84 / 10 = 8.4 px.
-      m_TickWidth = CSng(m_ClientRectangle2.Width - 1) / CSng(Math.Max(m_TickHeight - 1, 1))
+      m_TickSpacing = CSng(m_RectBottomRightTicks.Width - 1) / CSng(Math.Max(m_TickCount - 1, 1))
       Dim valueRange As Single = Math.Max(Me.Maximum - Me.Minimum, 1)
       ' Pixels per value unit, used by Get_ThumbX/Y and Get_ValueFromLocation. Example: an 85 px
       ' track with range 0..10 gives 8.5. valueRange is Single, so the division is floating point.
       ' A range of 0 counts as 1, so the thumb sits at the track's start.
-      m_PixelValue = m_RectDrawTrack.Width / valueRange
+      m_PixelsPerUnit = m_RectDrawTrack.Width / valueRange
       If System.Windows.Forms.TrackBarRenderer.IsSupported Then
         ' CreateGraphics is needed only for this renderer call; Using disposes it.
         m_ThumbPosRectangle.Size = System.Windows.Forms.TrackBarRenderer.GetBottomPointingThumbSize(g, TrackBarThumbState.Normal)
@@ -878,13 +864,13 @@ Public Class NetTrackBar
   ''' </summary>
   ''' <remarks></remarks>
   Private Sub InitValues()
-    ' Fills all four state images up front. The returned references are not needed here.
-    Dim dw As Image = Get_ResizedThumbImage(ControlMode.Disabled)
-    Dim nw As Image = Get_ResizedThumbImage(ControlMode.Normal)
-    Dim pw As Image = Get_ResizedThumbImage(ControlMode.Pressed)
-    Dim hw As Image = Get_ResizedThumbImage(ControlMode.Hover)
+    ' Fills all four state images up front.
+    Get_TransparentThumbImage(ControlMode.Disabled)
+    Get_TransparentThumbImage(ControlMode.Normal)
+    Get_TransparentThumbImage(ControlMode.Pressed)
+    Get_TransparentThumbImage(ControlMode.Hover)
     ' Tick count must exist before the rectangles, because Rect_Assign_* divides by it.
-    Me.GetTickWidth()
+    Me.Calculate_TickPositions()
     If Me.IsOrientationHorizontal Then
       Me.Rect_Assign_Horizontal()
     Else
@@ -896,21 +882,21 @@ Public Class NetTrackBar
     Using g As Graphics = Me.CreateGraphics
       'set all rectangles
       m_RectDrawTrack.X = Me.ClientRectangle.Width \ 2
-      m_RectDrawTrack.Y = Me.ClientRectangle.Y + m_IndentHeight
-      m_RectDrawTrack.Width = m_ThumbWidth
-      m_RectDrawTrack.Height = Me.ClientRectangle.Height - (m_IndentHeight * 2)
+      m_RectDrawTrack.Y = Me.ClientRectangle.Y + m_TrackIndent
+      m_RectDrawTrack.Width = m_TrackThickness
+      m_RectDrawTrack.Height = Me.ClientRectangle.Height - (m_TrackIndent * 2)
 
-      Me.m_ClientRectangle2.Y = m_RectDrawTrack.Y
-      m_ClientRectangle2.X = m_RectDrawTrack.X + 8
-      m_ClientRectangle2.Width = 4
-      Me.m_ClientRectangle2.Height = m_RectDrawTrack.Height
-      m_RectTicks = m_ClientRectangle2
-      m_RectTicks.X = Me.m_RectDrawTrack.X - 8
+      Me.m_RectBottomRightTicks.Y = m_RectDrawTrack.Y
+      m_RectBottomRightTicks.X = m_RectDrawTrack.X + 8
+      m_RectBottomRightTicks.Width = 4
+      Me.m_RectBottomRightTicks.Height = m_RectDrawTrack.Height
+      m_RectTopLeftTicks = m_RectBottomRightTicks
+      m_RectTopLeftTicks.X = Me.m_RectDrawTrack.X - 8
 
-      m_TickWidth = CSng(m_ClientRectangle2.Height - 1) / CSng(Math.Max(m_TickHeight - 1, 1))
+      m_TickSpacing = CSng(m_RectBottomRightTicks.Height - 1) / CSng(Math.Max(m_TickCount - 1, 1))
 
       Dim valueRange As Single = Math.Max(Me.Maximum - Me.Minimum, 1)
-      m_PixelValue = m_RectDrawTrack.Height / valueRange
+      m_PixelsPerUnit = m_RectDrawTrack.Height / valueRange
       If System.Windows.Forms.TrackBarRenderer.IsSupported Then
         m_ThumbPosRectangle.Size = System.Windows.Forms.TrackBarRenderer.GetRightPointingThumbSize(g, TrackBarThumbState.Normal)
       Else
@@ -1183,9 +1169,9 @@ DefaultValue(0)> _
       ' then hand it back through Value.
       m_Value = m_CurrentValue
       If m_CurrentValue <> oldValue Then RaiseEvent ValueChanged(Me, New EventArgs)
-      ' Uses the m_PixelValue from the last InitValues.
+      ' Uses the m_PixelsPerUnit from the last InitValues.
       Me.Calculate_ThumbXY()
-      ' During a drag, repainting is left to the MouseClick_On* caller, so each mouse move ends in
+      ' During a drag, repainting is left to the Value_* caller, so each mouse move ends in
       ' a single synchronous refresh.
       If Not Me.IsOnPressedState Then Me.Control_Refresh()
     End Set
