@@ -334,8 +334,8 @@ Public Class NetTrackBarTests
 
     <Fact>
     Public Sub ToolboxBitmapIsEmbedded()
-        Dim attribute As ToolboxBitmapAttribute = CType(Attribute.GetCustomAttribute(GetType(NetTrackBar), GetType(ToolboxBitmapAttribute)), ToolboxBitmapAttribute)
-        Dim image As Image = attribute.GetImage(GetType(NetTrackBar))
+        Dim toolboxBitmap As ToolboxBitmapAttribute = CType(Attribute.GetCustomAttribute(GetType(NetTrackBar), GetType(ToolboxBitmapAttribute)), ToolboxBitmapAttribute)
+        Dim image As Image = toolboxBitmap.GetImage(GetType(NetTrackBar))
         Assert.NotNull(image)
         Assert.Equal(New Size(16, 16), image.Size)
     End Sub
