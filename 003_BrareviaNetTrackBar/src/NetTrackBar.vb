@@ -631,7 +631,7 @@ Public Class NetTrackBar
     Else
       Me.m_ControlMode = ControlMode.Normal
     End If
-    Me.Control_InvalidateBounds()
+    Me.Control_Invalidate()
   End Sub
 
   ''' <summary>
@@ -787,13 +787,6 @@ Public Class NetTrackBar
     ' Update paints the invalidated area synchronously instead of waiting for the message queue.
     Me.Invalidate()
     Me.Update()
-  End Sub
-
-  ''' <summary>
-  ''' Invalidates the area of the control.
-  ''' </summary>
-  Private Sub Control_InvalidateBounds()
-    Me.Control_Invalidate()
   End Sub
 
   Private Sub Set_CachedThumbImage(ByVal mode As ControlMode, ByVal thumb As Image)

@@ -697,10 +697,6 @@ Namespace Brarevia.NetTrackBar
             End If
         End Sub
 
-        Private Sub InvalidateBounds()
-            SafeInvalidate()
-        End Sub
-
         ''' <summary>
         ''' Erases the thumb at its current spot before the value moves. While the status is None,
         ''' any paint that runs inside SafeInvalidate skips the thumb, so the old image is not drawn
@@ -1226,7 +1222,7 @@ Namespace Brarevia.NetTrackBar
             Else
                 Me.thumbStatus = ThumbState.Normal
             End If
-            Me.InvalidateBounds()
+            Me.SafeInvalidate()
         End Sub
 
         Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
